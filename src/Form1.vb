@@ -86,6 +86,40 @@ Public Class Form1
     End Sub
 
 #Region "イベントプロシージャ"
+    ' 読み込み
+    Private Sub Form1_Load(sender As Object, e As System.EventArgs)
+        ' The corner targets sit 200 pixels diagonally from the centre with radii up to 110, so
+        ' the field needs 310 pixels on each side of it.
+        Me.ClientSize = New Size(640, 640)
+        ScreenCenter = New Point(picScreen.Width \ 2, picScreen.Height \ 2)
+
+        ' Pages printed at a translated origin or centred on a point get this format; SubScore
+        ' hangs below its point, so it has one of its own.
+        Dim Centering As New StringFormat With {.Alignment = StringAlignment.Center, .LineAlignment = StringAlignment.Center}
+        Dim BigFont As New Font("ＭＳ ゴシック", 48, FontStyle.Bold)
+        Dim MiddleFont As New Font("ＭＳ ゴシック", 16, FontStyle.Bold)
+        Dim SmallFont As New Font("ＭＳ ゴシック", 12)
+
+        With myPml
+            .Add("Title1", New PML.Page.SolidPage With {.Text = Text, .Font = MiddleFont, .ForeColor = Color.Pink, .Locate = New Point(16, 16)})
+            .Add("Title2", New PML.Page.SolidPage With {.Text = Text, .Font = BigFont, .ForeColor = Color.HotPink, .Format = Centering})
+            .Add("HiScore", New PML.Page.SolidPage With {.Text = GetHiScoreString(), .Font = MiddleFont, .ForeColor = Color.Gold, .Locate = ScreenCenter + New Size(-100, 40)})
+            .Add("Operation1", New PML.Page.SolidPage With {.Text = "左クリック：スタート" & vbCrLf & "右クリック：終了" & vbCrLf & "中クリック：音の入／切", .Font = SmallFont, .ForeColor = Color.White, .Locate = ScreenCenter + New Size(-100, 100)})
+            .Add("Copyright", New PML.Page.SolidPage With {.Text = String.Format("Copyright (C) {0}  Ver.{1}", My.Application.Info.CompanyName, My.Application.Info.Version), .ForeColor = Color.Gray, .Locate = New Point(16, picScreen.Height - 24)})
+            .Add("Sound", New PML.Page.SolidPage With {.Text = GetSoundString(), .Font = SmallFont, .ForeColor = Color.LightSkyBlue, .Locate = New Point(picScreen.Width - 56, 8)})
+            .Add("CountDown", New PML.Page.SolidPage With {.Font = BigFont, .ForeColor = Color.White, .Locate = ScreenCenter, .Format = Centering})
+            .Add("TimeLimit", New PML.Page.SolidPage With {.Font = MiddleFont, .Locate = New Point(8, 8)})
+            .Add("Boss", New PML.Page.SolidPage With {.Text = "ボス出現！", .Font = MiddleFont, .ForeColor = Color.OrangeRed, .Locate = ScreenCenter + New Size(-48, -170)})
+            .Add("GameSet", New PML.Page.SolidPage With {.Font = MiddleFont, .ForeColor = Color.Red, .Format = Centering})
+            .Add("Result", New PML.Page.SolidPage With {.Text = "結果発表", .Font = MiddleFont, .ForeColor = Color.Pink, .Locate = New Point(8, 8)})
+            .Add("TimeBonus", New PML.Page.SolidPage With {.Font = SmallFont, .ForeColor = Color.White, .Locate = ScreenCenter + New Size(-120, -280)})
+            .Add("TotalScore", New PML.Page.SolidPage With {.Font = MiddleFont, .ForeColor = Color.Gold, .Locate = ScreenCenter + New Size(-120, -250)})
+            .Add("Operation2", New PML.Page.SolidPage With {.Text = "左クリック：タイトルへ", .Font = SmallFont, .ForeColor = Color.White, .Locate = ScreenCenter + New Size(-90, 280)})
+            .Add("SubScore", New PML.Page.SolidPage With {.ForeColor = Color.Lime, .Format = New StringFormat With {.Alignment = StringAlignment.Center}})
+            .Add("NewRecord", New PML.Page.OutlinePage With {.Text = "新記録！", .Font = BigFont, .Width = 2, .Format = Centering})
+        End With
+    End Sub
+
     ' 起動
     Private Sub Form1_Shown(sender As Object, e As System.EventArgs) Handles Me.Shown
         Status = StatusFlag.Title
@@ -429,7 +463,7 @@ Public Class Form1
                     ReDim .Mouth(3)
                 End If
                 For J As Byte = 0 To MOUTH_CORNER - 1
-                    .Mouth(J) = .Center.CircleMotion(.Radius, .Bone(J))
+                    .Mouth(J) = CircleMotion(.Center, .Radius, .Bone(J))
                 Next
                 Grp.DrawPolygon(Pens.White, .Mouth)
             End With
@@ -505,9 +539,9 @@ Public Class Form1
                 ' The scoring point is where the two diagonals cross, not Center. For example,
                 ' Radius 90 and a shot 30 pixels from the crossing give 60 points. A shot farther
                 ' away than Radius gives negative points.
-                Dim P1 As Point = Point.Round(.Mouth(0).GetLineCrossPoint(.Mouth(2), .Mouth(1), .Mouth(3)).Point)
+                Dim P1 As Point = Point.Round(GetLineCrossPoint(.Mouth(0), .Mouth(2), .Mouth(1), .Mouth(3)).Point)
                 If (.Shot) Then
-                    SubScore(I, 1) = CInt(P1.GetDistance_P2P(.Shoot))
+                    SubScore(I, 1) = CInt(GetDistance_P2P(P1, .Shoot))
                     SubScore(I, 0) = .Radius - SubScore(I, 1)
                 Else
                     ' -1 marks an unshot target, which is shown as 無打. Shoot is moved to the
