@@ -262,11 +262,10 @@ Public Class DrawEngin
     ''' <param name="PageItem">Source Page Data(Outline Font)</param>
     Public Sub DrawOutline(ByVal Grp As Graphics, ByVal PageItem As OutlinePage)
         With PageItem
-            ' AddString takes the em size in world units, while Font.Size is in the font's unit
-            ' (points by default). A 9-point font therefore outlines at 9 units, against about 12
-            ' pixels for DrawString at 96 dpi.
+            ' AddString takes the em size in world units, so the font's points are converted to
+            ' pixels as DrawString does: a 9-point font outlines at 12 pixels at 96 dpi.
             Using gpt As GraphicsPath = New GraphicsPath
-                gpt.AddString(.Text, .Font.FontFamily, .Font.Style, .Font.Size, .Locate, .Format)
+                gpt.AddString(.Text, .Font.FontFamily, .Font.Style, .Font.SizeInPoints * Grp.DpiY / 72, .Locate, .Format)
                 ' Fill comes before stroke so the outline lies over the fill. The pen is centred
                 ' on the path, so half of Width overlaps the glyph.
                 Grp.FillPath(New SolidBrush(.ForeColor), gpt)

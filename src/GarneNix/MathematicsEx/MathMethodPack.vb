@@ -120,9 +120,9 @@ Namespace GarneNix.MathematicsEx
             Dim CrossPointY As Single = LineY1 + vt * schers
 
 
-            ' GetDistance_P2P takes Integers, so the cross point is rounded to whole numbers here;
-            ' the example above clamps to (10,0) and returns sqrt(34) ≈ 5.83.
-            Return GetDistance_P2P(PointX, PointY, CrossPointX, CrossPointY)
+            ' The distance is taken from the unrounded foot; the example above clamps to (10,0)
+            ' and returns sqrt(34) ≈ 5.83.
+            Return Math.Sqrt(Math.Pow(CrossPointX - PointX, 2) + Math.Pow(CrossPointY - PointY, 2))
 
         End Function
 

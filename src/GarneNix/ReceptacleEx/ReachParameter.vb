@@ -110,9 +110,9 @@ Namespace GarneNix.ReceptacleEx
         End Property
 
         Public Function UpDown(ByVal Value As Integer) As Integer
-            ' Adding Maximum lets steps down to -Maximum wrap, e.g. Count 0, Maximum 5, UpDown(-1)
-            ' gives 4. Mod keeps the sign of the dividend, so UpDown(-7) gives -2.
-            Count = (Count + Value + Maximum) Mod Maximum
+            ' Mod keeps the sign of the dividend, so Maximum is added to a negative remainder to
+            ' wrap any step into 0 to Maximum - 1, e.g. Count 0, Maximum 5, UpDown(-7) gives 3.
+            Count = ((Count + Value) Mod Maximum + Maximum) Mod Maximum
             Return Count
         End Function
     End Class
