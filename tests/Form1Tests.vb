@@ -82,10 +82,19 @@ Public Class Form1Tests
         Next
     End Sub
 
-    Private Sub TallyToEnd()
-        For I As Integer = 1 To 40
-            If Status = "ResultStop" Then Exit Sub
-            Tick()
+    ''' <summary>
+    ''' Plays out a round with one shot 5 pixels from target 0's crossing, worth 45 points: 15
+    ''' seconds, the 4 ticks of the game set and the 16 steps of the tally.
+    ''' </summary>
+    Private Sub PlayOneShotRound()
+        StartPlay()
+        Click(MouseButtons.Left, 125, 120)
+        Tick(35)
+    End Sub
+
+    Private Sub ShootAll()
+        For I As Integer = 0 To 4
+            Click(MouseButtons.Left, Centers(I).X, Centers(I).Y)
         Next
     End Sub
 
@@ -176,9 +185,7 @@ Public Class Form1Tests
     <Fact>
     Public Sub GameSet_ShowsTheEndThenTalliesToANewRecord()
         StartPlay()
-        For I As Integer = 0 To 4
-            Click(MouseButtons.Left, Centers(I).X, Centers(I).Y)
-        Next
+        ShootAll()
         For Each Shown As String In {"終", "終了"}
             Tick()
             Assert.Equal(Shown, Page("GameSet").Text)
@@ -187,7 +194,11 @@ Public Class Form1Tests
         Assert.Equal("Result", Status)
         Assert.Equal(500, Timer.Interval)
         Assert.Equal("残り14秒 × 5点 ＝ 70点", Page("TimeBonus").Text)
-        TallyToEnd()
+        ' With the centre target the tally ends after 20 steps.
+        Tick(19)
+        Assert.Equal("Result", Status)
+        Tick()
+        Assert.Equal("ResultStop", Status)
         ' Every shot hit its crossing: each target gives its whole radius.
         Assert.Equal("合計520点", Page("TotalScore").Text)
         Assert.Equal("130点(0)", Page("SubScore").Text)
@@ -199,13 +210,17 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub LeftClickAfterTheTally_ReturnsToTheTitleWithTheHighScore()
-        StartPlay()
-        Click(MouseButtons.Left, 125, 120)
-        Tick(19)
-        TallyToEnd()
+        PlayOneShotRound()
         Click(MouseButtons.Left, 320, 320)
         Assert.Equal("Title", Status)
         Assert.Equal(100, Timer.Interval)
+        Assert.Equal("最高得点：45点", Page("HiScore").Text)
+
+        ' A lower total is no new record and leaves the high score.
+        StartPlay()
+        Tick(35)
+        Assert.False(Member("NewRecord"))
+        Click(MouseButtons.Left, 320, 320)
         Assert.Equal("最高得点：45点", Page("HiScore").Text)
     End Sub
 
@@ -242,8 +257,7 @@ Public Class Form1Tests
     Public Sub Tally_ScoresTheDistanceFromTheCrossing_AndNothingForAnUnshotTarget()
         StartPlay()
         Click(MouseButtons.Left, 123, 124)
-        Tick(15)
-        Tick(4)
+        Tick(19)
         Assert.Equal("残り0秒 × 5点 ＝ 0点", Page("TimeBonus").Text)
         Dim SubScore(,) As Integer = Member("SubScore")
         Assert.Equal({45, 5}, {SubScore(0, 0), SubScore(0, 1)})
@@ -257,33 +271,6 @@ Public Class Form1Tests
         Assert.Equal("ResultStop", Status)
         Assert.Equal("0点(無打)", Page("SubScore").Text)
         Assert.Equal("合計45点", Page("TotalScore").Text)
-    End Sub
-
-    <Fact>
-    Public Sub Tally_TakesTwentyStepsWithTheCentreTarget()
-        StartPlay()
-        For I As Integer = 0 To 4
-            Click(MouseButtons.Left, Centers(I).X, Centers(I).Y)
-        Next
-        Tick(4)
-        Tick(19)
-        Assert.Equal("Result", Status)
-        Tick()
-        Assert.Equal("ResultStop", Status)
-    End Sub
-
-    <Fact>
-    Public Sub NoNewRecord_WhenTheTotalDoesNotPassTheHighScore()
-        StartPlay()
-        Click(MouseButtons.Left, 125, 120)
-        Tick(19)
-        TallyToEnd()
-        Click(MouseButtons.Left, 320, 320)
-        StartPlay()
-        Tick(19)
-        TallyToEnd()
-        Assert.False(Member("NewRecord"))
-        Assert.Equal(45, DirectCast(Member("Score"), GarneNix.ReceptacleEx.ReachInteger).GetHigh)
     End Sub
 #End Region
 

@@ -36,17 +36,11 @@ Public Class PmlTests
 
     <Fact>
     Public Sub Print_DrawsTheNamedPages_OrEveryPageForAnEmptyOperand()
-        For Each Macro As String In {"PRINT=A,Nope", "?=A", "print = A :"}
+        For Each Run As (Macro As String, All As Boolean) In {("PRINT=A,Nope", False), ("?=A", False), ("print = A :", False), ("PRINT=", True), ("PRINT", True), ("?", True)}
             Dim Bmp As Bitmap = Canvas()
-            Book.Run(Graphics.FromImage(Bmp), Macro)
-            Assert.False(Ink(Bmp, 0, 100).IsEmpty)
-            Assert.True(Ink(Bmp, 100, 200).IsEmpty)
-        Next
-        For Each Macro As String In {"PRINT=", "PRINT", "?"}
-            Dim Bmp As Bitmap = Canvas()
-            Book.Run(Graphics.FromImage(Bmp), Macro)
-            Assert.False(Ink(Bmp, 0, 100).IsEmpty)
-            Assert.False(Ink(Bmp, 100, 200).IsEmpty)
+            Book.Run(Graphics.FromImage(Bmp), Run.Macro)
+            Assert.False(Ink(Bmp, 0, 100).IsEmpty, Run.Macro)
+            Assert.Equal(Run.All, Not Ink(Bmp, 100, 200).IsEmpty)
         Next
     End Sub
 
