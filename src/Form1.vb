@@ -524,6 +524,7 @@ Public Class Form1
             End With
         Next
 
+        Pen.Dispose()
     End Sub
 
     ' ポイント計算

@@ -5,12 +5,18 @@ Public Class GarneNixTests
 
 #Region "MathMethodPack"
     <Fact>
-    Public Sub CircleMotion_TurnsClockwiseOnScreenFromTheXAxis()
+    Public Sub CircleMotion_AndRollMotion_TurnClockwiseOnScreen()
         Assert.Equal(New Point(10, 15), CircleMotion(New Point(10, 10), 5, 90))
         Assert.Equal(New Point(5, 10), CircleMotion(New Point(10, 10), 5, 180))
         Dim Turned As PointF = CircleMotion(New PointF(0, 0), 2, 45)
         Assert.Equal(Math.Sqrt(2), CDbl(Turned.X), 4)
         Assert.Equal(Math.Sqrt(2), CDbl(Turned.Y), 4)
+
+        ' RollMotion turns the moving point about the centre, so zero degrees leaves it in place.
+        Dim Rolled As PointF = RollMotion(New Point(10, 10), New Point(15, 10), 90)
+        Assert.Equal(10.0, CDbl(Rolled.X), 4)
+        Assert.Equal(15.0, CDbl(Rolled.Y), 4)
+        Assert.Equal(New PointF(15, 10), RollMotion(New Point(10, 10), New Point(15, 10), 0))
     End Sub
 
     <Fact>

@@ -236,7 +236,9 @@ Public Class DrawEngin
     ''' <param name="PageItem">Source Page Data(Solid Font)</param>
     Public Sub DrawSolid(ByVal Grp As Graphics, ByVal PageItem As SolidPage)
         With PageItem
-            Grp.DrawString(.Text, .Font, New SolidBrush(.ForeColor), .Locate, .Format)
+            Using Brush As SolidBrush = New SolidBrush(.ForeColor)
+                Grp.DrawString(.Text, .Font, Brush, .Locate, .Format)
+            End Using
         End With
     End Sub
 
@@ -250,8 +252,9 @@ Public Class DrawEngin
             ' The gradient runs from StartPoint to EndPoint in drawing coordinates, independent of
             ' Locate, and repeats beyond them. GDI+ rejects identical points, and both default to
             ' Point.Empty.
-            Grp.DrawString(.Text, .Font,
-                            New LinearGradientBrush(.StartPoint, .EndPoint, .ForeColor, .SubColor), .Locate, .Format)
+            Using Brush As LinearGradientBrush = New LinearGradientBrush(.StartPoint, .EndPoint, .ForeColor, .SubColor)
+                Grp.DrawString(.Text, .Font, Brush, .Locate, .Format)
+            End Using
         End With
     End Sub
 
@@ -268,8 +271,10 @@ Public Class DrawEngin
                 gpt.AddString(.Text, .Font.FontFamily, .Font.Style, .Font.SizeInPoints * Grp.DpiY / 72, .Locate, .Format)
                 ' Fill comes before stroke so the outline lies over the fill. The pen is centred
                 ' on the path, so half of Width overlaps the glyph.
-                Grp.FillPath(New SolidBrush(.ForeColor), gpt)
-                Grp.DrawPath(New Pen(.SubColor, .Width), gpt)
+                Using Brush As SolidBrush = New SolidBrush(.ForeColor), Pen As Pen = New Pen(.SubColor, .Width)
+                    Grp.FillPath(Brush, gpt)
+                    Grp.DrawPath(Pen, gpt)
+                End Using
             End Using
         End With
     End Sub
@@ -281,7 +286,9 @@ Public Class DrawEngin
     ''' <param name="PageItem">Source Page Data(ExtentFont)</param>
     Public Sub DrawExtent(ByVal Grp As Graphics, ByVal PageItem As ExtentPage)
         With PageItem
-            Grp.DrawString(.Text, .Font, New SolidBrush(.ForeColor), .Extent, .Format)
+            Using Brush As SolidBrush = New SolidBrush(.ForeColor)
+                Grp.DrawString(.Text, .Font, Brush, .Extent, .Format)
+            End Using
         End With
     End Sub
 

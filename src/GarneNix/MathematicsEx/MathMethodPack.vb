@@ -49,9 +49,9 @@ Namespace GarneNix.MathematicsEx
             Dim sAngle As Single = Angle / 180 * Math.PI
             With RollMotion
                 .X = (RollingPoint.X - Center.X) * Math.Cos(sAngle) -
-                     (RollingPoint.Y - Center.Y) * Math.Sin(sAngle) + RollingPoint.X
+                     (RollingPoint.Y - Center.Y) * Math.Sin(sAngle) + Center.X
                 .Y = (RollingPoint.X - Center.X) * Math.Sin(sAngle) +
-                     (RollingPoint.Y - Center.Y) * Math.Cos(sAngle) + RollingPoint.Y
+                     (RollingPoint.Y - Center.Y) * Math.Cos(sAngle) + Center.Y
             End With
             Return RollMotion
         End Function
