@@ -127,7 +127,7 @@ Public Class Form1
     End Sub
 
     ' 終了
-    Private Sub FormMain_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Form1_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Status = StatusFlag.Quit
     End Sub
 
@@ -310,7 +310,7 @@ Public Class Form1
     Private Sub picScreen_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles picScreen.MouseMove
         Select Case Status
             Case StatusFlag.Play
-                Dim Tmp As Byte = Lockon
+                Dim LastLockon As Byte = Lockon
                 Lockon = 0
                 ' The first target whose circle contains the pointer wins.
                 Do While Lockon <> (TARGET_COUNTE + CShort(Boss = 0))
@@ -322,7 +322,7 @@ Public Class Form1
                     Lockon += 1
                 Loop
                 ' Repaints only when the highlighted target changes.
-                If Lockon <> Tmp Then picScreen.Refresh()
+                If Lockon <> LastLockon Then picScreen.Refresh()
         End Select
     End Sub
 
@@ -540,16 +540,16 @@ Public Class Form1
                 ' The scoring point is where the two diagonals cross, not Center. For example,
                 ' Radius 90 and a shot 30 pixels from the crossing give 60 points. A shot farther
                 ' away than Radius gives negative points.
-                Dim P1 As Point = Point.Round(GetLineCrossPoint(.Mouth(0), .Mouth(2), .Mouth(1), .Mouth(3)).Point)
+                Dim ApexPoint As Point = Point.Round(GetLineCrossPoint(.Mouth(0), .Mouth(2), .Mouth(1), .Mouth(3)).Point)
                 If (.Shot) Then
-                    SubScore(I, 1) = CInt(GetDistance_P2P(P1, .Shoot))
+                    SubScore(I, 1) = CInt(GetDistance_P2P(ApexPoint, .Shoot))
                     SubScore(I, 0) = .Radius - SubScore(I, 1)
                 Else
                     ' -1 marks an unshot target, which is shown as 無打. Shoot is moved to the
                     ' crossing so DrawUvula draws its line from there.
                     SubScore(I, 1) = -1
                     SubScore(I, 0) = 0
-                    .Shoot = P1
+                    .Shoot = ApexPoint
                 End If
             End With
         Next
