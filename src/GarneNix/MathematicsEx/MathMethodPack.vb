@@ -90,34 +90,34 @@ Namespace GarneNix.MathematicsEx
             ' passed in False, the foot is clamped to the nearer end. On return it is True only
             ' when the foot fell outside.
             Dim Bunbo As Single
-            Dim Fraction As Single
+            Dim Bunshi As Single
             Dim ht As Single = LineX2 - LineX1
             Dim vt As Single = LineY2 - LineY1
 
             ' medium variables
             Bunbo = Math.Pow(ht, 2) + Math.Pow(vt, 2)
-            Fraction = ht * (LineX1 - PointX) + vt * (LineY1 - PointY)
+            Bunshi = ht * (LineX1 - PointX) + vt * (LineY1 - PointY)
 
-            ' schers is where the perpendicular foot lies along the segment, 0 at (LineX1,LineY1)
+            ' Ratio is where the perpendicular foot lies along the segment, 0 at (LineX1,LineY1)
             ' and 1 at (LineX2,LineY2); e.g. segment (0,0)-(10,0) and point (15,3) give 150 / 100
             ' = 1.5.
-            Dim schers As Single = -Fraction / Bunbo
+            Dim Ratio As Single = -Bunshi / Bunbo
 
             If ErrorMode = True Then
-                If schers < 0 Or schers > 1 Then Return -1 ' Error Mode
+                If Ratio < 0 Or Ratio > 1 Then Return -1 ' Error Mode
                 ErrorMode = False
             Else
-                If schers < 0 Then
-                    schers = 0
+                If Ratio < 0 Then
+                    Ratio = 0
                     ErrorMode = True
-                ElseIf schers > 1 Then
-                    schers = 1
+                ElseIf Ratio > 1 Then
+                    Ratio = 1
                     ErrorMode = True
                 End If
             End If
 
-            Dim CrossPointX As Single = LineX1 + ht * schers
-            Dim CrossPointY As Single = LineY1 + vt * schers
+            Dim CrossPointX As Single = LineX1 + ht * Ratio
+            Dim CrossPointY As Single = LineY1 + vt * Ratio
 
 
             ' The distance is taken from the unrounded foot; the example above clamps to (10,0)
