@@ -102,7 +102,7 @@ Public Class Form1Tests
     Private ReadOnly Centers() As Point = {New Point(120, 120), New Point(520, 120), New Point(120, 520), New Point(520, 520), New Point(320, 320)}
 #End Region
 
-#Region "ジョブ"
+#Region "遊び方"
     <Fact>
     Public Sub Start_OpensOnTheSwingingTitle()
         Assert.Equal("Title", Status)
